@@ -1,7 +1,8 @@
 ' Opens a shapefile the user picks, through the COM shapefile library, and keeps it in a shared
 ' field. It then builds one ListView column per attribute field and one row per shape. The save
 ' handler later writes that same in-memory object to a new path, so a read must happen before a
-' save. Both handlers split the chosen path at its last backslash into a folder and a file name.
+' save. Both handlers split the chosen path at its last directory separator into a folder and a
+' file name.
 Imports nvsDemoVBShapefile
 
 Partial Public Class Form1
@@ -33,12 +34,12 @@ Partial Public Class Form1
 
       'Get the filename from the open file dialog and read
       Dim f As String
-      ' For example, "C:\data\roads.shp" is split into folder "C:\data" and file "roads.shp" on
-      ' the next call.
+      ' For example, "/data/roads.shp" is split into folder "/data" and file "roads.shp" on the
+      ' next call (on Windows, "C:\data\roads.shp" into "C:\data" and "roads.shp").
       f = OpenFileDialog1.FileName
 
   'Read the shapefile into memory
-      shp.readShapefile(f.Substring(0, f.LastIndexOf("\")), f.Substring(f.LastIndexOf("\") + 1))
+      shp.readShapefile(f.Substring(0, f.LastIndexOf(IO.Path.DirectorySeparatorChar)), f.Substring(f.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1))
 
       'Create the table headers using the shapefile table description
       'Note that we use the for each method to iterate through all of 
@@ -101,7 +102,7 @@ Private Sub cmdSaveShapefile_Click(ByVal sender As System.Object, ByVal e As Sys
         f = SaveFileDialog1.FileName
 
         'Write the shapefile to the desired location
-        If shp.writeShapefile(f.Substring(0, f.LastIndexOf("\")), f.Substring(f.LastIndexOf("\") + 1)) Then
+        If shp.writeShapefile(f.Substring(0, f.LastIndexOf(IO.Path.DirectorySeparatorChar)), f.Substring(f.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)) Then
           ' This shows only when writeShapefile returns True; a False return shows the error box
           ' below.
           MessageBox.Show("Shapefile save successfully.", "SUCCESS", MessageBoxButtons.OK, MessageBoxIcon.Information)

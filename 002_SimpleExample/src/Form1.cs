@@ -300,8 +300,8 @@ namespace Simple_Example
 	        string f = openFileDialog1.FileName;
 
 	        //C# requires us to create variables that we can ref to send the COM functions
-	        string basePath = f.Substring(0, f.LastIndexOf("\\"));
-	        string filename = f.Substring(f.LastIndexOf("\\") + 1);
+	        string basePath = f.Substring(0, f.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
+	        string filename = f.Substring(f.LastIndexOf(System.IO.Path.DirectorySeparatorChar) + 1);
 	        //Read the shapefile into memory
 	        shp.readShapefile(ref basePath, ref filename);
 	        
@@ -327,7 +327,7 @@ namespace Simple_Example
 	        ListViewItem item;
 	        string col;
 	        ListView1.Items.Clear();
-	        for (short i = 1; i < shp.ShapeObjects.Count(); i++)
+	        for (short i = 1; i <= shp.ShapeObjects.Count(); i++)
 	        {
 	          shpObj = shp.getShapeObject(ref i);
 	          item = new ListViewItem();
@@ -364,8 +364,8 @@ namespace Simple_Example
 	          string f = saveFileDialog1.FileName;
 
 	          //Write the shapefile to the desired location
-	          string basePath = f.Substring(0, f.LastIndexOf("\\"));
-	          string filename = f.Substring(f.LastIndexOf("\\") + 1);
+	          string basePath = f.Substring(0, f.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
+	          string filename = f.Substring(f.LastIndexOf(System.IO.Path.DirectorySeparatorChar) + 1);
 	          if (shp.writeShapefile(ref basePath, ref filename))
 	            MessageBox.Show("Shapefile save successfully.", "SUCCESS", MessageBoxButtons.OK, MessageBoxIcon.Information);
 	          else
