@@ -16,7 +16,9 @@ namespace Simple_Example.Tests
 		[SetUp]
 		public void Open()
 		{
-			folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+			// One folder that stays: the file dialog reopens in the folder it last showed and fails where that is gone.
+			folder = Path.Combine(TestContext.CurrentContext.TestDirectory, "work");
+			if (Directory.Exists(folder)) Directory.Delete(folder, true);
 			Directory.CreateDirectory(folder);
 			foreach (var file in Directory.GetFiles(Path.Combine(TestContext.CurrentContext.TestDirectory, "testdata")))
 				File.Copy(file, Path.Combine(folder, Path.GetFileName(file)));
@@ -28,7 +30,6 @@ namespace Simple_Example.Tests
 		public void Close()
 		{
 			form.Dispose();
-			Directory.Delete(folder, true);
 		}
 
 		private T Find<T>(string name) where T : Control
@@ -55,12 +56,12 @@ namespace Simple_Example.Tests
 			var timer = new Timer { Interval = 100 };
 			timer.Tick += (sender, e) =>
 			{
-				var dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f != form && f.Modal);
+				var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f != form && f.Modal);
 				if (dialog == null) return;
 				captions.Add(dialog.Text);
 				var answer = pending.Count > 0 ? pending.Dequeue().Split('>') : new[] { "", "Cancel" };
 				if (answer[0] != "") dialog.ActiveControl.Text = answer[0];
-				ButtonOf(dialog, answer[1]).PerformClick();
+				dialog.BeginInvoke((MethodInvoker)ButtonOf(dialog, answer[1]).PerformClick);
 			};
 			timer.Start();
 			Find<Button>(button).PerformClick();
