@@ -38,11 +38,12 @@ Public Class Form1Tests
   Private Function Click(button As String, ParamArray answers As String()) As List(Of String)
     Dim captions As New List(Of String)
     Dim pending As New Queue(Of String)(answers)
+    Dim answered As New HashSet(Of Form)
     Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
     AddHandler timer.Tick,
       Sub(sender, e)
         Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f IsNot form AndAlso f.Modal)
-        If dialog Is Nothing Then Return
+        If dialog Is Nothing OrElse Not answered.Add(dialog) Then Return ' once: the click may not have closed it by the next tick
         captions.Add(dialog.Text)
         Dim answer As String() = If(pending.Count > 0, pending.Dequeue().Split(">"c), New String() {"", "Cancel"})
         If answer(0) <> "" Then dialog.ActiveControl.Text = answer(0)

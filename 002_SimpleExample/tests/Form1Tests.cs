@@ -53,11 +53,12 @@ namespace Simple_Example.Tests
 		{
 			var captions = new List<string>();
 			var pending = new Queue<string>(answers);
+			var answered = new HashSet<Form>();
 			var timer = new Timer { Interval = 100 };
 			timer.Tick += (sender, e) =>
 			{
 				var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f != form && f.Modal);
-				if (dialog == null) return;
+				if (dialog == null || !answered.Add(dialog)) return; // once: the click may not have closed it by the next tick
 				captions.Add(dialog.Text);
 				var answer = pending.Count > 0 ? pending.Dequeue().Split('>') : new[] { "", "Cancel" };
 				if (answer[0] != "") dialog.ActiveControl.Text = answer[0];
