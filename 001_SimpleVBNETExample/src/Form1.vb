@@ -69,9 +69,9 @@ ListView1.Columns.Add(td.name, 50, HorizontalAlignment.Right)
       ListView1.Items.Clear()
       For Each shpObj In shp.ShapeObjects
         item = New ListViewItem
-        ' A new ListViewItem already has one subitem, so it is set here rather than added. This
-        ' step needs at least one column.
-        item.SubItems.Item(0).Text = Trim(shpObj.Record.getFieldByName(ListView1.Columns.Item(0).Text).value)
+        ' A new ListViewItem already has one subitem, so it is set here rather than added, when
+        ' there is a column to read it from.
+        If ListView1.Columns.Count > 0 Then item.SubItems.Item(0).Text = Trim(shpObj.Record.getFieldByName(ListView1.Columns.Item(0).Text).value)
         ' With 3 columns, i runs from 1 to 2 and adds two more cells, so each row follows the
         ' column order.
         For i = 1 To ListView1.Columns.Count - 1

@@ -331,8 +331,11 @@ namespace Simple_Example
 	        {
 	          shpObj = shp.getShapeObject(ref i);
 	          item = new ListViewItem();
-	          col = ListView1.Columns[0].Text;
-	          item.SubItems[0].Text = shpObj.Record.getFieldByName(ref col).value.Trim();
+	          if (ListView1.Columns.Count > 0)
+	          {
+	            col = ListView1.Columns[0].Text;
+	            item.SubItems[0].Text = shpObj.Record.getFieldByName(ref col).value.Trim();
+	          }
 	          for (int j = 1; j < ListView1.Columns.Count; j++)
 	          {
 	            col = ListView1.Columns[j].Text;
